@@ -11,7 +11,7 @@
             Utente <asp:TextBox ID="txtUtente" runat="server"></asp:TextBox><br />
             Password <asp:TextBox ID="txtPassword" runat="server"></asp:TextBox><br />
             <asp:Button ID="btnAccedi" runat="server" Text="Accedi" /><br />
-            <asp:Label ID="lblErrori" runat="server" Visible="False"></asp:Label><br />
+            <asp:Label ID="lblErrori" runat="server"></asp:Label><br />
             <asp:Label ID="lblIp" runat="server"></asp:Label>
         </div>
     </form>
