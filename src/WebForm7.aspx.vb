@@ -72,6 +72,7 @@ Public Class WebForm7
     End Sub
 
     Private Sub BindData()
+        grdUtentiEventi.PageIndex = Session("paginaStorico") - 1
         grdUtentiEventi.DataSource = Session("tabella")
         grdUtentiEventi.DataBind()
     End Sub
@@ -162,7 +163,7 @@ Public Class WebForm7
     End Sub
 
     Protected Sub btnUtentiMeno_Click(sender As Object, e As EventArgs) Handles btnUtentiMeno.Click
-        Session("paginaStorico") += 1
+        If Session("paginaStorico") > 1 Then Session("paginaStorico") -= 1
         Response.Redirect("StoricoEventi.aspx")
     End Sub
 

@@ -60,6 +60,7 @@ Public Class WebForm4
 
 
     Private Sub BindData()
+        grdUtentiEventi.PageIndex = Session("pagina") - 1
         grdUtentiEventi.DataSource = Session("tabella")
         grdUtentiEventi.DataBind()
     End Sub
@@ -349,7 +350,7 @@ avanti:
     Protected Sub btnUtentiMeno_Click(sender As Object, e As EventArgs) Handles btnUtentiMeno.Click
 
 
-        Session("pagina") -= 1
+        If Session("pagina") > 1 Then Session("pagina") -= 1
         Response.Redirect("gestioneeventi.aspx")
     End Sub
 

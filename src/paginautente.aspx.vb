@@ -152,6 +152,7 @@ Public Class WebForm5
 
     Private Sub BindAltriUtenti()
         'bind datatable to the Grid
+        grdAltriUtenti.PageIndex = Session("paginaAltri") - 1
         grdAltriUtenti.DataSource = Session("TabellaAltriUtenti")
         grdAltriUtenti.DataBind()
     End Sub
@@ -403,7 +404,7 @@ Public Class WebForm5
     End Sub
 
     Protected Sub btnUtentiMeno_Click(sender As Object, e As EventArgs) Handles btnUtentiMeno.Click
-        Session("paginaAltri") -= 1
+        If Session("paginaAltri") > 1 Then Session("paginaAltri") -= 1
         Response.Redirect("PaginaUtente.aspx")
 
     End Sub

@@ -291,8 +291,10 @@ Public Class Sessione
             stato = 2
         End Try
         If rpc Then
-            w.Write(CByte(&H79))
-            w.Write(If(stato = 2, -6, 0))
+            If stato <> 2 Then
+                w.Write(CByte(&H79))
+                w.Write(0)
+            End If
             Done(w, &HFE, stato, righe)
         Else
             Done(w, &HFD, stato, righe)

@@ -23,9 +23,9 @@ Public Class Browser
     Public Function Post(Optional campi As Dictionary(Of String, String) = Nothing, Optional pulsante As String = Nothing,
                          Optional destinatario As String = Nothing, Optional argomento As String = "") As String
         Dim dati As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(Html, "<input type=""(?:hidden|text|password)"" name=""([^""]+)""([^>]*)>")
-            Dim v = Regex.Match(m.Groups(2).Value, "value=""([^""]*)""")
-            dati(m.Groups(1).Value) = WebUtility.HtmlDecode(v.Groups(1).Value)
+        For Each m As Match In Regex.Matches(Html, "<input ([^>]*type=""(?:hidden|text|password)""[^>]*)>")
+            Dim nome = Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value
+            dati(nome) = WebUtility.HtmlDecode(Regex.Match(m.Groups(1).Value, "value=""([^""]*)""").Groups(1).Value)
         Next
         If campi IsNot Nothing Then
             For Each c In campi
@@ -52,7 +52,7 @@ Public Class Browser
 
     ' The full name of a control whose name ends with $nome, or nome itself.
     Public Function Nome(breve As String) As String
-        Dim m = Regex.Match(Html, "name=""([^""]*\$" & Regex.Escape(breve) & ")""")
+        Dim m = Regex.Match(Html, "(ctl00[\w$]*\$" & Regex.Escape(breve) & ")(?![\w$])")
         Return If(m.Success, m.Groups(1).Value, breve)
     End Function
 
@@ -62,6 +62,11 @@ Public Class Browser
             d(coppie(i)) = coppie(i + 1)
         Next
         Return d
+    End Function
+
+    ' The name of the grid's edit text box for a column, which carries the column's name as its title.
+    Public Function Casella(colonna As String) As String
+        Return Regex.Match(Html, "<input [^>]*name=""([^""]*)""[^>]*title=""" & Regex.Escape(colonna) & """").Groups(1).Value
     End Function
 
     ' The text of the element with the given id suffix, such as a label.
