@@ -64,7 +64,8 @@ Public Class EventiTests
         Assert.Contains("color:Green", b.Html)
         Assert.DoesNotContain("txtEvento", b.Html)
         b.Get("gestioneeventi.aspx")
-        Assert.Contains(codice & ".<br/> Assedio<br/>" & data.ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture), b.Griglia("grdUtentiEventi")(0))
+        Dim intestazione = b.Griglia("grdUtentiEventi")(0).First(Function(c) c.StartsWith(codice & ".<br/> Assedio<br/>"))
+        Assert.Equal(data, Date.Parse(intestazione.Substring(intestazione.LastIndexOf(">") + 1), Globalization.CultureInfo.InvariantCulture))
     End Sub
 
     <Fact>
@@ -118,9 +119,7 @@ Public Class GestioneEventiTests
     <Fact>
     Public Sub IPulsantiUtentiSfoglianoLePagineSenzaAndarePrimaDellaPrima()
         Dim b = Admin()
-        For i = 1 To 11
-            CreaUtente(b, NuovoUtente(), "pw")
-        Next
+        AlmenoUndiciUtenti(b)
         b.Get("gestioneeventi.aspx")
         Dim prima = Utenti(b, "grdUtentiEventi", 1)
         Assert.Equal(10, prima.Count)

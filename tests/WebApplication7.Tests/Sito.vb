@@ -25,6 +25,14 @@ Public Module Sito
         b.Clicca("btnSalvaUtente", Browser.Campi("txtUtente", utente, "txtNome", "Nome", "txtCognome", "Cognome", "txtPassword", password, "txtPasswordC", password))
     End Sub
 
+    ' Enough users for a second page of 10 in the grids.
+    Public Sub AlmenoUndiciUtenti(b As Browser)
+        b.Get("Utenti.aspx")
+        While b.Griglia("GridView3").Count <= 11
+            CreaUtente(b, NuovoUtente(), "pw")
+        End While
+    End Sub
+
     Public Sub CreaEvento(b As Browser, codice As String, titolo As String, data As Date)
         b.Get("CreaEvento.aspx")
         Dim giorno = (data.Date - #1/1/2000#).Days.ToString()
