@@ -6,7 +6,6 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
-Imports MySqlConnector
 
 Module Program
     Public SocketMariaDb As String

@@ -63,14 +63,14 @@ Public Class Sessione
     End Function
 
     ' Sends a tabular result (0x04) split into packets of the negotiated size.
-    Private Sub Invia(dati As Byte(), Optional tipo As Byte = 4)
+    Private Sub Invia(dati As Byte())
         Dim pos = 0
         Dim numero As Byte = 1
         Do
             Dim n = Math.Min(dimensionePacchetto - 8, dati.Length - pos)
             Dim ultimo = pos + n >= dati.Length
             Dim lunghezza = n + 8
-            flusso.Write({tipo, CByte(If(ultimo, 1, 0)), CByte(lunghezza >> 8), CByte(lunghezza And 255), 0, 0, numero, 0})
+            flusso.Write({4, CByte(If(ultimo, 1, 0)), CByte(lunghezza >> 8), CByte(lunghezza And 255), 0, 0, numero, 0})
             flusso.Write(dati, pos, n)
             pos += n
             numero = CByte((numero + 1) And 255)

@@ -101,8 +101,7 @@ Public Class GestioneEventiTests
         Dim codice = NuovoCodice()
         CreaEvento(b, codice, "Torneo", Date.Today.AddDays(5))
         b.Get("gestioneeventi.aspx")
-        b.Post(destinatario:="grdUtentiEventi", argomento:="Edit$0")
-        Dim aggiorna = Text.RegularExpressions.Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Update").Groups(1).Value
+        Dim aggiorna = Modifica(b, "grdUtentiEventi", 0)
         Dim casella = b.Casella(codice)
         b.Post(Browser.Campi(casella, "boh"), destinatario:=aggiorna)
         Assert.Equal("BOH Valore non ammessoBOH", b.Testo("lblErrori"))

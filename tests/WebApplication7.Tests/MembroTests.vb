@@ -29,17 +29,13 @@ Public Class PaginaUtenteTests
         CreaEvento(Admin(), codice, "Palio", Date.Today.AddDays(6))
         Dim b = Famiglia()
         Dim riga = Utenti(b, "grdUtente", 1).IndexOf(figlio)
-        Dim aggiorna = Function()
-                           b.Post(destinatario:="grdUtente", argomento:="Edit$" & riga)
-                           Return Text.RegularExpressions.Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Update").Groups(1).Value
-                       End Function
-        Dim bersaglio = aggiorna()
+        Dim bersaglio = Modifica(b, "grdUtente", riga)
         b.Post(Browser.Campi(b.Casella(codice), "x"), destinatario:=bersaglio)
         Assert.Equal("X Valore non ammessoX", b.Testo("lblErrori"))
         b.Post(Browser.Campi(b.Casella(codice), "forse"), destinatario:=bersaglio) ' the row is still being edited
         Assert.Equal("FORSE", b.Griglia("grdUtente")(riga + 1)(2))
         ' Only the family's rows are saved, whatever user name the row is given.
-        bersaglio = aggiorna()
+        bersaglio = Modifica(b, "grdUtente", riga)
         b.Post(Browser.Campi(b.Casella("Utente"), altro, b.Casella(codice), "no"), destinatario:=bersaglio)
         Dim riepilogo = Admin()
         riepilogo.Get("Excel2.aspx")

@@ -43,6 +43,12 @@ Public Module Sito
         b.Clicca("btnCreaEvento", Browser.Campi("txtEvento", codice, "txtTitoloEvento", titolo, "txtLuogo", "Pavia"))
     End Sub
 
+    ' Puts a grid's row into edit mode and returns the postback target of its Update link.
+    Public Function Modifica(b As Browser, griglia As String, riga As Integer) As String
+        b.Post(destinatario:=griglia, argomento:="Edit$" & riga)
+        Return Text.RegularExpressions.Regex.Match(b.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Update").Groups(1).Value
+    End Function
+
     ' The event codes in a grid's header, in their order.
     Public Function Codici(b As Browser, griglia As String) As List(Of String)
         Return b.Griglia(griglia)(0).Where(Function(c) c.Contains(".<br/>")).Select(Function(c) c.Substring(0, c.IndexOf("."c))).ToList()
