@@ -52,6 +52,7 @@ Public Class EventiTests
         b.Get("CreaEvento.aspx")
         b.Clicca("btnCreaEvento", Browser.Campi("txtEvento", ""))
         Assert.Equal("Evento non può essere vuoto", b.Testo("lblErrori"))
+        Assert.Equal("utf-8", b.Charset)
     End Sub
 
     <Fact>

@@ -13,6 +13,7 @@ Public Class Browser
     Public Property Html As String = ""
     Public Property Url As String = ""
     Public Property ContentType As String = ""
+    Public Property Charset As String = ""
 
     Public Function [Get](percorso As String) As String
         Return Leggi(client.GetAsync(percorso).Result)
@@ -87,6 +88,7 @@ Public Class Browser
     Private Function Leggi(risposta As HttpResponseMessage) As String
         Url = risposta.RequestMessage.RequestUri.ToString()
         ContentType = If(risposta.Content.Headers.ContentType?.MediaType, "")
+        Charset = If(risposta.Content.Headers.ContentType?.CharSet, "")
         Html = risposta.Content.ReadAsStringAsync().Result
         Return Html
     End Function
