@@ -85,8 +85,9 @@ END //
 
 DELIMITER ;
 
--- The account of VG.StringaConnessione, and the first site admin.
+-- The account of Web.config's Rievocazioni connection string, and the first site admin, password admin,
+-- stored as VG.HashPassword stores it.
 CREATE USER IF NOT EXISTS 'AppUser'@'localhost';
 ALTER USER 'AppUser'@'localhost' IDENTIFIED BY '<PASSWORD>';
 GRANT ALL PRIVILEGES ON Rievocazioni.* TO 'AppUser'@'localhost';
-CALL sp_Utenti(1, 'admin', 'Amministratore', 'Sito', 'admin', 1, '');
+CALL sp_Utenti(1, 'admin', 'Amministratore', 'Sito', 'oJ4FlTIKlewN2VjKqGIQQA==:2VIOptydgsLRl+E9NIPmljg55L6QojWPxPqPjpa8bM8=', 1, '');

@@ -62,7 +62,7 @@ Public Class WebForm1
             comando.CommandText = "SELECT Password FROM tblUtenti WHERE Utente = @Utente"
 
             Dim esito As String = comando.ExecuteScalar
-            If Not esito.Equals(password) Then
+            If Not VerificaPassword(password, esito) Then
                 errore = "Password errata"
             Else
                 comando.CommandText = "SELECT count(*) FROM tblUtenti WHERE Utente = @Utente and admin = 1"

@@ -39,7 +39,7 @@ Public Class WebForm3
             utente = txtUtente.Text
         End If
 
-        res = SalvaUtente(1, utente, txtCognome.Text, txtNome.Text, txtPassword.Text, cbxAdmin.Checked, "")
+        res = SalvaUtente(1, utente, txtCognome.Text, txtNome.Text, HashPassword(txtPassword.Text), cbxAdmin.Checked, "")
         If res.Length > 1 Then
             lblErrori.Text = res
             lblErrori.ForeColor = Drawing.Color.Red

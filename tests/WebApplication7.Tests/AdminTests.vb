@@ -23,6 +23,7 @@ Public Class UtentiTests
         Dim membro As New Browser()
         membro.Accedi(cognome & "Mario", "pw")
         Assert.EndsWith("/PaginaUtente.aspx", membro.Url)
+        Assert.NotEqual("pw", CStr(Db("SELECT Password FROM tblUtenti WHERE Utente = @valore", cognome & "Mario")))
     End Sub
 
     <Fact>

@@ -1,3 +1,5 @@
+Imports MySqlConnector
+
 ' What the tests do on the site again and again, as a user does it.
 Public Module Sito
     Private ultimo As Long
@@ -56,5 +58,16 @@ Public Module Sito
 
     Public Function Utenti(b As Browser, griglia As String, colonna As Integer) As List(Of String)
         Return b.Griglia(griglia).Skip(1).Select(Function(r) r(colonna)).ToList()
+    End Function
+
+    ' Runs sql with @valore on the started site's MariaDB, .run/mysqld.sock, for what no page shows.
+    Public Function Db(sql As String, valore As String) As Object
+        Dim socket = IO.Path.GetFullPath(IO.Path.Combine(AppContext.BaseDirectory, "../../../../../.run/mysqld.sock"))
+        Using connessione As New MySqlConnection("Server=" & socket & ";Protocol=Unix;User ID=root;Database=Rievocazioni")
+            connessione.Open()
+            Dim comando As New MySqlCommand(sql, connessione)
+            comando.Parameters.AddWithValue("@valore", valore)
+            Return comando.ExecuteScalar()
+        End Using
     End Function
 End Module
