@@ -75,7 +75,7 @@ Public Class WebForm8
                         data = CDate(dataEvento)
                     End If
                     If mail.Length > 1 Then
-                        e.Row.Cells(celle).Text = text & ".<br/> " & mail & "<br/>" & data.ToShortDateString
+                        e.Row.Cells(celle).Text = Server.HtmlEncode(text) & ".<br/> " & Server.HtmlEncode(mail) & "<br/>" & Server.HtmlEncode(data.ToShortDateString)
                     End If
                 Next
             End If

@@ -88,7 +88,7 @@ Public Class WebForm4
                     dataEvento = CDate(DataLetta)
                 End If
                 If TitoloEvento.Length > 1 Then
-                    e.Row.Cells(index).Text = numeroEvento + ".<br/> " + TitoloEvento + "<br/>" + dataEvento.ToShortDateString
+                    e.Row.Cells(index).Text = Server.HtmlEncode(numeroEvento) + ".<br/> " + Server.HtmlEncode(TitoloEvento) + "<br/>" + Server.HtmlEncode(dataEvento.ToShortDateString)
                 End If
             Next
 

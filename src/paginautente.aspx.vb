@@ -173,7 +173,7 @@ Public Class WebForm5
                     End If
 
                     If strCampo1.Length > 1 Then
-                        e.Row.Cells(i).Text = Campo & ".<br/> " & strCampo1 & "<br/>" & Data.ToShortDateString
+                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strCampo1) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
                     End If
 
                 Next i
@@ -213,7 +213,7 @@ Public Class WebForm5
                         Data = strCampo2
                     End If
                     If strCampo1.Length > 1 Then
-                        e.Row.Cells(i).Text = Campo & ".<br/> " & strCampo1 & "<br/>" & Data.ToShortDateString
+                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strCampo1) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
                     End If
 
                 Next i

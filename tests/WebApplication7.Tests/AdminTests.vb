@@ -79,6 +79,17 @@ Public Class EventiTests
         Assert.Contains("Duplicate entry '" & codice & "'", b.Testo("lblErrori"))
         Assert.Contains("txtEvento", b.Html)
     End Sub
+
+    <Fact>
+    Public Sub ITitoliNelleIntestazioniSonoTesto()
+        Dim b = Admin()
+        Dim codice = NuovoCodice()
+        CreaEvento(b, codice, "Rocca & Borgo", Date.Today.AddDays(4))
+        For Each pagina In {"gestioneeventi.aspx grdUtentiEventi", "PaginaUtente.aspx grdUtente", "PaginaUtente.aspx grdAltriUtenti", "Excel2.aspx grdExcel"}
+            b.Get(pagina.Split(" "c)(0))
+            Assert.Contains(b.Griglia(pagina.Split(" "c)(1))(0), Function(c) c.StartsWith(codice & ".<br/> Rocca &amp; Borgo<br/>"))
+        Next
+    End Sub
 End Class
 
 Public Class GestioneEventiTests
