@@ -98,6 +98,7 @@ Public Class WebForm8
             connessione.Close()
         Catch ex As Exception
             result = "1"
+            If connessione.State <> ConnectionState.Closed Then connessione.Close()
         End Try
         If result = "" Then
             result = "1"

@@ -46,6 +46,7 @@ Public Class WebForm4
             DaA2.SelectCommand = miocomando2
             DaA2.Fill(db, "tblUe")
         Catch ex As Exception
+            lblErrori.Text = Server.HtmlEncode(ex.Message)
 
         End Try
         Dim tabella2 As New DataTable
@@ -240,6 +241,10 @@ avanti:
         For Each col As Object In tabella.Columns
             If colonna > 0 Then
                 risultato = Salvapartecipazioni(CType(row.Cells(1).Controls(0), TextBox).Text, tabella.Columns(colonna).ColumnName, CType(row.Cells(colonna + 1).Controls(0), TextBox).Text.ToUpper)
+                If risultato.Length > 1 Then
+                    lblErrori.Text = Server.HtmlEncode(risultato)
+                    Exit Sub
+                End If
 
             End If
             colonna = colonna + 1

@@ -69,6 +69,7 @@ Public Class WebForm5
                 'Leggo le partecipazioni agli eventi nel dataset ds mettendolo nella tabella tblUtente
                 Da1.Fill(ds, "tblUtente")
             Catch ex As Exception
+                lblErrori.Text = Server.HtmlEncode(ex.Message)
             End Try
             'put into datagrid datatable of tblUtente
             Dim dt As New DataTable
@@ -136,6 +137,7 @@ Public Class WebForm5
                 'Leggo le partecipazioni agli eventi nel dataset ds mettendolo nella tabella tblUe
                 Da1.Fill(ds, "tblUe")
             Catch ex As Exception
+                lblErrori.Text = Server.HtmlEncode(ex.Message)
             End Try
 
             'put into datagrid datatable of tblUe
@@ -307,6 +309,10 @@ Public Class WebForm5
         For Each lsItem As Object In dt.Columns
             If i > 0 Then
                 Dim Figlio As String = Salvapartecipazioni(CType(grdRow.Cells(1).Controls(0), TextBox).Text, dt.Columns(i).ColumnName, CType(grdRow.Cells(i + 1).Controls(0), TextBox).Text.ToUpper)
+                If Figlio.Length > 1 Then
+                    lblErrori.Text = Server.HtmlEncode(Figlio)
+                    Exit Sub
+                End If
             End If
             i += 1
         Next

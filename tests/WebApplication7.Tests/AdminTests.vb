@@ -126,6 +126,13 @@ Public Class GestioneEventiTests
         Assert.Contains("background-color:GreenYellow;"">SI<", b.Html)
         Dim evento = b.Griglia("grdEventi").First(Function(r) r(0) = codice)
         Assert.Equal("1", evento(4))
+        ' A save whose totals fail shows the error and keeps the row in edit mode.
+        ConEventoSenzaColonna(Date.Today.AddDays(-30), Sub(senza)
+                                                           aggiorna = Modifica(b, "grdUtentiEventi", 0)
+                                                           b.Post(Browser.Campi(b.Casella(codice), "no"), destinatario:=aggiorna)
+                                                           Assert.Contains(senza, b.Testo("lblErrori"))
+                                                           Assert.NotEmpty(b.Casella(codice))
+                                                       End Sub)
     End Sub
 
     <Fact>

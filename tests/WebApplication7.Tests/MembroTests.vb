@@ -21,6 +21,16 @@ Public Class PaginaUtenteTests
         Dim b = Famiglia()
         Assert.EndsWith("/PaginaUtente.aspx", b.Url)
         Assert.Equal({figlio, padre}.OrderBy(Function(u) u), Utenti(b, "grdUtente", 1))
+        ' Each grid whose window holds an event with no column shows the error.
+        ConEventoSenzaColonna(Date.Today.AddDays(8), Sub(senza)
+                                                         b.Clicca("btnDestraAltri")
+                                                         Assert.Contains(senza, b.Testo("lblErrori"))
+                                                         Assert.NotEmpty(Utenti(b, "grdAltriUtenti", 0))
+                                                         b.Clicca("btnDestra")
+                                                         b.Clicca("btnSinistraAltri")
+                                                         Assert.Contains(senza, b.Testo("lblErrori"))
+                                                         Assert.NotEmpty(Utenti(b, "grdUtente", 1))
+                                                     End Sub)
     End Sub
 
     <Fact>
@@ -41,6 +51,13 @@ Public Class PaginaUtenteTests
         riepilogo.Get("Excel2.aspx")
         Dim colonna = riepilogo.Griglia("grdExcel")(0).FindIndex(Function(c) c.StartsWith(codice & "."))
         Assert.Equal("&nbsp;", riepilogo.Griglia("grdExcel").First(Function(r) r(0) = altro)(colonna))
+        ' A save whose totals fail shows the error and keeps the row in edit mode.
+        ConEventoSenzaColonna(Date.Today.AddDays(-30), Sub(senza)
+                                                           bersaglio = Modifica(b, "grdUtente", riga)
+                                                           b.Post(Browser.Campi(b.Casella(codice), "si"), destinatario:=bersaglio)
+                                                           Assert.Contains(senza, b.Testo("lblErrori"))
+                                                           Assert.NotEmpty(b.Casella(codice))
+                                                       End Sub)
     End Sub
 
     <Fact>

@@ -60,6 +60,18 @@ Public Module Sito
         Return b.Griglia(griglia).Skip(1).Select(Function(r) r(colonna)).ToList()
     End Function
 
+    ' Runs azione while tblEventi holds an event dated data that has no column in tblUtentiEventi, as when
+    ' its code ends with a space, which MariaDB refuses in a column name: sp_Eventi stops after saving it.
+    Public Sub ConEventoSenzaColonna(data As Date, azione As Action(Of String))
+        Dim codice = NuovoCodice()
+        CreaEvento(Admin(), codice & " ", "Senza colonna", data)
+        Try
+            azione(codice)
+        Finally
+            Db("DELETE FROM tblEventi WHERE evento = @valore", codice & " ")
+        End Try
+    End Sub
+
     ' Runs sql with @valore on the started site's MariaDB, .run/mysqld.sock, for what no page shows.
     Public Function Db(sql As String, valore As String) As Object
         Dim socket = IO.Path.GetFullPath(IO.Path.Combine(AppContext.BaseDirectory, "../../../../../.run/mysqld.sock"))
