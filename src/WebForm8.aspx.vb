@@ -23,8 +23,7 @@ Public Class WebForm8
             adapter.Fill(dataSet, "tblUE")
             Dim tabellaExcel As New DataTable
             tabellaExcel = dataSet.Tables("tblUE")
-            ' The column count is stored once per session, when the value is still 0 or unset, and
-            ' later first loads reuse it.
+            ' The column count is stored once per session, when the value is still 0 or unset.
             If Session("ColonneExcel") = 0 Then
                 Session("ColonneExcel") = tabellaExcel.Columns.Count
             End If
@@ -33,7 +32,7 @@ Public Class WebForm8
             Dim data As Date
             ' Walks columns from last to first so removing one never shifts the index of a column
             ' still to visit; with 5 columns, removing index 3 leaves 0 to 2 in place.
-            For i As Integer = CInt(Session("ColonneExcel")) To 1 Step -1
+            For i As Integer = tabellaExcel.Columns.Count To 1 Step -1
                 Try
                     data = Query("Select DataEvento from tblEventi where evento = '" & tabellaExcel.Columns(i - 1).ColumnName.Replace("'", "''") & "'")
                     checkData = ""
@@ -123,7 +122,7 @@ Public Class WebForm8
             For Each row As GridViewRow In grdExcel.Rows
                 row.BackColor = System.Drawing.Color.White
                 For Each cell As TableCell In row.Cells
-                    If row.RowIndex Mod 2 = 0 Then
+                    If row.RowIndex Mod 2 = 1 Then
                         cell.BackColor = grdExcel.AlternatingRowStyle.BackColor
                     Else
                         cell.BackColor = grdExcel.RowStyle.BackColor

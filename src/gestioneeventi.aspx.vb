@@ -68,7 +68,7 @@ Public Class WebForm4
     Private Sub grdUtentiEventi_RowDataBound(sender As Object, e As GridViewRowEventArgs) Handles grdUtentiEventi.RowDataBound
 
         ' se siamo in modalita edit 
-        If (e.Row.RowState = DataControlRowState.Edit) Then
+        If (e.Row.RowState And DataControlRowState.Edit) = DataControlRowState.Edit Then
 
             e.Row.Cells(1).Controls(0).Focus()
 
@@ -305,7 +305,7 @@ avanti:
             For Each row As GridViewRow In grdUtentiEventi.Rows
                 row.BackColor = Color.White
                 For Each cell As TableCell In row.Cells
-                    If row.RowIndex Mod 2 = 0 Then
+                    If row.RowIndex Mod 2 = 1 Then
                         cell.BackColor = grdUtentiEventi.AlternatingRowStyle.BackColor
                     Else
                         cell.BackColor = grdUtentiEventi.RowStyle.BackColor
@@ -335,7 +335,7 @@ avanti:
     End Sub
 
     Protected Sub btnSinistra_Click(sender As Object, e As EventArgs) Handles btnSinistra.Click
-        Session("i") -= 1
+        If Session("i") > 0 Then Session("i") -= 1
         BindCampi()
         Response.Redirect("gestioneeventi.aspx")
     End Sub

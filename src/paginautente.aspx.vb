@@ -377,7 +377,7 @@ Public Class WebForm5
     End Sub
 
     Protected Sub btnSinistra_Click(sender As Object, e As EventArgs) Handles btnSinistra.Click
-        Session("i") -= 1
+        If Session("i") > 0 Then Session("i") -= 1
         Call DatiUtente()
         Response.Redirect("paginautente.aspx")
     End Sub
@@ -390,7 +390,7 @@ Public Class WebForm5
     End Sub
 
     Protected Sub btnSinistraAltri_Click(sender As Object, e As EventArgs) Handles btnSinistraAltri.Click
-        Session("iAltri") -= 1
+        If Session("iAltri") > 0 Then Session("iAltri") -= 1
         Call DatiAltriUtenti()
         Response.Redirect("paginautente.aspx")
 
