@@ -1,4 +1,4 @@
-<%@ Page Title="Crea evento" Language="vb" AutoEventWireup="false" MasterPageFile="~/Site1.Master" CodeBehind="BEx.aspx.vb" Inherits="WebApplication7.WebForm6" %>
+<%@ Page Title="Crea evento" Language="vb" AutoEventWireup="false" MasterPageFile="~/Site1.Master" CodeBehind="CreaEvento.aspx.vb" Inherits="WebApplication7.WebForm6" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <asp:Button ID="btnEventi" runat="server" Text="Eventi" />
     <asp:Button ID="btnUtenti" runat="server" Text="Utenti" /><br />
