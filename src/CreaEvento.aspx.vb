@@ -10,13 +10,13 @@ Public Class WebForm6
             lblErrori.Text = "Evento non può essere vuoto"
             Exit Sub
         End If
-        Dim withoutErrors As String
+        Dim esito As String
         'Creazione dell'evento
-        withoutErrors = SalvaEvento(1, txtEvento.Text, txtTitoloEvento.Text, txtDescrizione.Text, calData.SelectedDate, txtLuogo.Text, "")
+        esito = SalvaEvento(1, txtEvento.Text, txtTitoloEvento.Text, txtDescrizione.Text, calData.SelectedDate, txtLuogo.Text, "")
         ' SalvaEvento returns "1" when sp_Eventi ran. Any longer text is the exception message,
         ' and it is shown instead of the success note.
-        If withoutErrors.Length > 1 Then
-            lblErrori.Text = withoutErrors
+        If esito.Length > 1 Then
+            lblErrori.Text = esito
             Exit Sub
         End If
         'Evento creato correttamente

@@ -47,16 +47,16 @@ Public Class WebForm7
 
 
                 'Preparazione del secondo comando per prendere gli utenti-eventi
-                Dim dascad As New SqlDataAdapter
+                Dim daUtentiEventi As New SqlDataAdapter
                 Dim cmd As New SqlCommand
                 cmd.Connection = connessione
                 cmd.CommandType = CommandType.Text
                 cmd.CommandText = testoQuery
                 'refresh dei dati
-                dascad.SelectCommand = cmd
+                daUtentiEventi.SelectCommand = cmd
                 ' If any code has no matching column, the query fails and tblUe is never added.
                 ' The session then gets Nothing and the grid shows no rows.
-                dascad.Fill(dsStorico, "tblUe")
+                daUtentiEventi.Fill(dsStorico, "tblUe")
             Catch ex As Exception
             End Try
 

@@ -60,21 +60,21 @@ Public Class WebForm8
     '' Change the header row's text
     Private Sub grdExcel_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles grdExcel.RowDataBound
         If (e.Row.RowType = DataControlRowType.DataRow) Or e.Row.RowType = DataControlRowType.Header Then
-            Dim text As String = ""
-            Dim mail As String = ""
+            Dim evento As String = ""
+            Dim titolo As String = ""
             Dim dataEvento As String
             Dim data As Date
             If e.Row.RowType = DataControlRowType.Header Then
                 For celle As Integer = 0 To e.Row.Cells.Count - 1
-                    text = e.Row.Cells(celle).Text
-                    mail = Query("Select TitoloEvento from tblEventi where evento = '" & text.Replace("'", "''") & "'")
-                    dataEvento = Query("Select DataEvento from tblEventi where evento = '" & text.Replace("'", "''") & "'")
+                    evento = e.Row.Cells(celle).Text
+                    titolo = Query("Select TitoloEvento from tblEventi where evento = '" & evento.Replace("'", "''") & "'")
+                    dataEvento = Query("Select DataEvento from tblEventi where evento = '" & evento.Replace("'", "''") & "'")
                     ' Headers of columns with no matching event keep their plain text.
                     If dataEvento.Length > 1 Then
                         data = CDate(dataEvento)
                     End If
-                    If mail.Length > 1 Then
-                        e.Row.Cells(celle).Text = Server.HtmlEncode(text) & ".<br/> " & Server.HtmlEncode(mail) & "<br/>" & Server.HtmlEncode(data.ToShortDateString)
+                    If titolo.Length > 1 Then
+                        e.Row.Cells(celle).Text = Server.HtmlEncode(evento) & ".<br/> " & Server.HtmlEncode(titolo) & "<br/>" & Server.HtmlEncode(data.ToShortDateString)
                     End If
                 Next
             End If

@@ -16,7 +16,7 @@ Public Class WebForm4
             Exit Sub
         End If
         Dim DaA As New SqlClient.SqlDataAdapter
-        Dim db As New DataSet
+        Dim ds As New DataSet
         Dim miocomando As SqlClient.SqlCommand
         miocomando = New SqlClient.SqlCommand
         miocomando.CommandType = CommandType.Text
@@ -26,31 +26,31 @@ Public Class WebForm4
         miocomando.Parameters.AddWithValue("@DaEvento", Session("i") + 1)
         miocomando.Parameters.AddWithValue("@aEvento", Session("i") + 4)
         DaA.SelectCommand = miocomando
-        db.Clear()
-        DaA.Fill(db, "tblEventi")
+        ds.Clear()
+        DaA.Fill(ds, "tblEventi")
         Try
-            Dim derivedTableColumns As String = "SELECT Utente "
+            Dim testoQuery As String = "SELECT Utente "
             Dim indice As Integer = 0
-            For Each ignoredVariable As Object In db.Tables("tblEventi").Rows
-                derivedTableColumns += "," + NomeColonna(db.Tables("tblEventi").Rows(indice).Item(1).ToString)
+            For Each riga As Object In ds.Tables("tblEventi").Rows
+                testoQuery += "," + NomeColonna(ds.Tables("tblEventi").Rows(indice).Item(1).ToString)
                 indice = indice + 1
             Next
-            derivedTableColumns += " FROM tblutentiEventi"
+            testoQuery += " FROM tblutentiEventi"
             'dentro aggiungo from
             Dim DaA2 As New SqlClient.SqlDataAdapter
             Dim miocomando2 As SqlClient.SqlCommand
             miocomando2 = New SqlClient.SqlCommand
             miocomando2.Connection = connessione
             miocomando2.CommandType = CommandType.Text
-            miocomando2.CommandText = derivedTableColumns
+            miocomando2.CommandText = testoQuery
             DaA2.SelectCommand = miocomando2
-            DaA2.Fill(db, "tblUe")
+            DaA2.Fill(ds, "tblUe")
         Catch ex As Exception
             lblErrori.Text = Server.HtmlEncode(ex.Message)
 
         End Try
         Dim tabella2 As New DataTable
-        tabella2 = db.Tables("tblUE")
+        tabella2 = ds.Tables("tblUE")
         Session("tabella") = tabella2
         BindData()
     End Sub
@@ -126,8 +126,8 @@ Public Class WebForm4
 
     End Sub
     Protected Function Query(ByVal Stringa As String)
-        Dim utenti As String
-        utenti = ""
+        Dim risultato As String
+        risultato = ""
         Dim cmd As SqlCommand
         cmd = New SqlClient.SqlCommand
         cmd.Connection = connessione
@@ -135,14 +135,14 @@ Public Class WebForm4
         cmd.CommandText = Stringa
         Try
             connessione.Open()
-            utenti = cmd.ExecuteScalar()
+            risultato = cmd.ExecuteScalar()
             connessione.Close()
         Catch ex As Exception
-            utenti = "1"
+            risultato = "1"
             ChiudiConnessione()
         End Try
-        If utenti = "" Then utenti = "1"
-        Return utenti
+        If risultato = "" Then risultato = "1"
+        Return risultato
     End Function
 
     Private Function QueryEvento(ByVal Stringa As String, ByVal numeroEvento As String) As String

@@ -167,15 +167,15 @@ Public Class WebForm5
             If e.Row.RowType = DataControlRowType.Header Then
                 For i As Integer = 0 To e.Row.Cells.Count - 1
                     Dim Campo As String = e.Row.Cells(i).Text 'estraggo numero della gara
-                    Dim strCampo1 As String = Query("Select TitoloEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
-                    Dim strCampo2 As String = Query("Select DataEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
+                    Dim strTitolo As String = Query("Select TitoloEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
+                    Dim strData As String = Query("Select DataEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
                     Dim Data As Date
-                    If strCampo2.Length > 1 Then
-                        Data = strCampo2
+                    If strData.Length > 1 Then
+                        Data = strData
                     End If
 
-                    If strCampo1.Length > 1 Then
-                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strCampo1) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
+                    If strTitolo.Length > 1 Then
+                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strTitolo) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
                     End If
 
                 Next i
@@ -208,14 +208,14 @@ Public Class WebForm5
             If e.Row.RowType = DataControlRowType.Header Then
                 For i As Integer = 0 To e.Row.Cells.Count - 1
                     Dim Campo As String = e.Row.Cells(i).Text 'estraggo numero della gara
-                    Dim strCampo1 As String = Query("Select TitoloEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
-                    Dim strCampo2 As String = Query("Select DataEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
+                    Dim strTitolo As String = Query("Select TitoloEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
+                    Dim strData As String = Query("Select DataEvento from tblEventi where evento = '" & Campo.Replace("'", "''") & "'")
                     Dim Data As Date
-                    If strCampo2.Length > 1 Then
-                        Data = strCampo2
+                    If strData.Length > 1 Then
+                        Data = strData
                     End If
-                    If strCampo1.Length > 1 Then
-                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strCampo1) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
+                    If strTitolo.Length > 1 Then
+                        e.Row.Cells(i).Text = Server.HtmlEncode(Campo) & ".<br/> " & Server.HtmlEncode(strTitolo) & "<br/>" & Server.HtmlEncode(Data.ToShortDateString)
                     End If
 
                 Next i
@@ -242,7 +242,7 @@ Public Class WebForm5
     End Sub
 
     Protected Function Query(ByVal Stringa As String) As Object
-        Dim ss As String = ""
+        Dim risultato As String = ""
         Dim cmdSelect As New SqlCommand
 
         cmdSelect.Connection = connessione
@@ -254,17 +254,17 @@ Public Class WebForm5
             'apre la connessione
             connessione.Open()
             'Execute
-            ss = cmdSelect.ExecuteScalar()
+            risultato = cmdSelect.ExecuteScalar()
             'chiusura
             connessione.Close()
         Catch ex As Exception
-            ss = "1"
+            risultato = "1"
             ChiudiConnessione()
         End Try
-        If ss = "" Then
-            ss = "1"
+        If risultato = "" Then
+            risultato = "1"
         End If
-        Return ss
+        Return risultato
     End Function
 
 
@@ -294,9 +294,9 @@ Public Class WebForm5
         For Each lsItem As Object In dt.Columns
             If i > 0 Then
                 Try
-                    Dim Figlio As String = CType(grdRow.Cells(i + 1).Controls(0), TextBox).Text.ToUpper
-                    If Figlio <> "SI" And Figlio <> "NO" And Figlio <> "FORSE" And Figlio <> "" Then
-                        lblErrori.Text = Figlio & " Valore non ammesso" & Figlio
+                    Dim Stato As String = CType(grdRow.Cells(i + 1).Controls(0), TextBox).Text.ToUpper
+                    If Stato <> "SI" And Stato <> "NO" And Stato <> "FORSE" And Stato <> "" Then
+                        lblErrori.Text = Stato & " Valore non ammesso" & Stato
                         Exit Sub
                     End If
                 Catch ex As Exception
@@ -308,9 +308,9 @@ Public Class WebForm5
         i = 0
         For Each lsItem As Object In dt.Columns
             If i > 0 Then
-                Dim Figlio As String = Salvapartecipazioni(CType(grdRow.Cells(1).Controls(0), TextBox).Text, dt.Columns(i).ColumnName, CType(grdRow.Cells(i + 1).Controls(0), TextBox).Text.ToUpper)
-                If Figlio.Length > 1 Then
-                    lblErrori.Text = Server.HtmlEncode(Figlio)
+                Dim Risultato As String = Salvapartecipazioni(CType(grdRow.Cells(1).Controls(0), TextBox).Text, dt.Columns(i).ColumnName, CType(grdRow.Cells(i + 1).Controls(0), TextBox).Text.ToUpper)
+                If Risultato.Length > 1 Then
+                    lblErrori.Text = Server.HtmlEncode(Risultato)
                     Exit Sub
                 End If
             End If
