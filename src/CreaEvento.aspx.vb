@@ -61,8 +61,7 @@ Public Class WebForm6
     End Function
 
     Private Sub ChiudiConnessione()
-        ' State is a ConnectionState. Closed is 0, so any other state converts to True.
-        If connessione.State Then
+        If connessione.State <> ConnectionState.Closed Then
             connessione.Close()
         End If
     End Sub

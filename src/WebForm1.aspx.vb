@@ -9,7 +9,6 @@ Public Class WebForm1
     Private connessione As New SqlConnection(StringaConnessione)
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         txtPassword.TextMode = TextBoxMode.Password
-        Dim Utente As HttpContext = HttpContext.Current
 
         Form.DefaultButton = btnAccedi.UniqueID
     End Sub

@@ -145,7 +145,7 @@ Public Class WebForm7
     End Sub
 
     Private Sub ChiudiConnessione()
-        If connessione.State Then
+        If connessione.State <> ConnectionState.Closed Then
             connessione.Close()
         End If
     End Sub

@@ -27,7 +27,6 @@ Public Class WebForm8
             If Session("ColonneExcel") = 0 Then
                 Session("ColonneExcel") = tabellaExcel.Columns.Count
             End If
-            Dim accolta As Integer = CInt(Session("ColonneExcel"))
             Dim checkData As String = ""
             Dim data As Date
             ' Walks columns from last to first so removing one never shifts the index of a column
